@@ -4,13 +4,27 @@ Imports PDFCreatorPilotLib
 Partial Public Class clsStampaModelloOrdinario
 
     Dim PDFPrincipale As PDFDocument4
-    Dim StrTmp As String
+    Dim StrTmp As String = System.IO.Path.GetTempPath()
     Dim PathModelli As String
-    Private FrmL As frmLista
+    Private FrmL As New frmLista
     Dim Pagine As Long
     Dim frmProg As frmProgresso
     Dim FIRMA As String
     Dim FIRMAINT As String
+    Dim Base As ADODB.Connection
+    Dim Prova As Boolean
+    Dim IDs As String
+    Dim FiltroSingoloprogessivo As String = ""
+    ' Company data, read once and printed on sheets 1 to 3. The codes are split one character per
+    ' slot from index 1.
+    Dim CFAZ(16) As String
+    Dim CFSPEZZATO(16) As String
+    Dim CFAZINTERO As String = ""
+    Dim DENOMINAZIONEAZ As String = ""
+    Dim NOMEAZ As String = ""
+    Dim TELAZ As String = ""
+    Dim EMAILAZ As String = ""
+    Dim CFINTERMEDIARIO As String = ""
 
 
     ''' <summary>

@@ -1,0 +1,25 @@
+Imports System.IO
+Imports Xunit
+
+Public Class StampaTests
+
+    ' Job 8: every sheet of the model in print order, each with the values that it prints.
+    <Fact>
+    Public Sub IniziaStampa_StampaOgniFoglioConISuoiValori()
+        Dim Uscita = NuovaCartella()
+        Dim Stampa As New clsStampaModelloOrdinario
+
+        Assert.True(Stampa.IniziaStampa(Modelli, "1", ModelloDiProva(), "AZ1"))
+        Stampa.StampaDefinitivamente("Modello", Uscita, True)
+
+        Dim Attesi = {"ACME SRL", "3331234567", "VERDI",
+                      "4001", "5001", "6001", "7001", "OTTO1", "9001", "10001", "UNDICI1",
+                      "4002", "5002", "6002", "DSTCF000000001", "DSTCF000000001", "DSTCF000000001",
+                      "DODICI1", "TREDICI1", "BIANCHI"}
+        Dim Fogli = Pagine(Path.Combine(Uscita, "Modello.pdf"))
+        Assert.Equal(Attesi.Length, Fogli.Length)
+        For i = 0 To Attesi.Length - 1
+            Assert.Contains(Attesi(i), Fogli(i))
+        Next
+    End Sub
+End Class
