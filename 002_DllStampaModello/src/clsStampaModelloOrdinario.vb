@@ -668,7 +668,7 @@ Partial Public Class clsStampaModelloOrdinario
                         SvuotaCampi(F85, 0, F85.Length)
                         SvuotaCampi(F10, 0, F10.Length)
                         SvuotaCampi(F11, 0, F11.Length)
-                        SvuotaCampi(F12, 1, F1.Length)
+                        SvuotaCampi(F12, 1, F12.Length)
 
 
                         Dim RsG3 As New ADODB.Recordset

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Windows.Forms
 Imports Mono.Data.Sqlite
 
 ' The print runs share the temp folder, whose page names go down to the second: one at a time.
@@ -79,6 +80,15 @@ Friend Module Ambiente
         Inserisci(Db, "L", "ID", 1, "CodiceAz", "AZ1", "PROGRESSIVO", 1, "MODULO", 1, "LB001001", "TREDICI1", "LB001416", "ULTIMO")
         Return Db
     End Function
+
+    ''' <summary>Runs Azione, closing each modal box (a message) that it opens.</summary>
+    Friend Sub ChiudendoIMessaggi(Azione As Action)
+        Using Orologio As New Timer With {.Interval = 300}
+            AddHandler Orologio.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+            Orologio.Start()
+            Azione()
+        End Using
+    End Sub
 
     ''' <summary>The text of each page of a PDF, through pdftotext.</summary>
     Friend Function Pagine(Pdf As String) As String()

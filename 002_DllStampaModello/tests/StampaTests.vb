@@ -21,5 +21,7 @@ Public Class StampaTests
         For i = 0 To Attesi.Length - 1
             Assert.Contains(Attesi(i), Fogli(i))
         Next
+        ' Module 2 has no G3 row: its sheet 11 keeps none of module 1's values.
+        Assert.DoesNotContain("VENTICINQUE", Fogli(16))
     End Sub
 End Class
