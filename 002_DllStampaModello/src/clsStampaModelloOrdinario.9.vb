@@ -37,6 +37,20 @@ Partial Public Class clsStampaModelloOrdinario
     End Function
 
     ''' <summary>
+    ''' The header of sheets 8 and 13, as on sheets 4 to 12: the fiscal code, and MODULO in two
+    ''' boxes, a single character in the right one.
+    ''' </summary>
+    Private Sub Intestazione(ByVal doc As PDFDocument4, ByVal CF As String, ByVal MODULO As String)
+        doc.ShowTextAt(128, 27, CF)
+        If Len(MODULO) = 2 Then
+            doc.ShowTextAt(544, 27, Mid(MODULO, 1, 1))
+            doc.ShowTextAt(560, 27, Mid(MODULO, 2, 1))
+        ElseIf Len(MODULO) = 1 Then
+            doc.ShowTextAt(560, 27, MODULO)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Fills sheet 8 from template 8.pdf: slots 1 to 60 and 71 to 76, five to a row, then the five
     ''' rows of 12 boxes that F81 to F85 hold for the flag strings of slots 8, 36, 38, 42 and 48.
     ''' </summary>
@@ -45,23 +59,12 @@ Partial Public Class clsStampaModelloOrdinario
         Dim fnt1 As Integer
         Dim Riga As Integer
         Dim Colonna As Integer
-        Dim xStr1 As String
-        Dim xStr2 As String
 
         doc.Open(PathModelli & "\8.pdf", "")
         fnt1 = doc.AddFont("Lucida Console", False, False, False, False)
         doc.UseFont(fnt1, 8)
 
-        doc.ShowTextAt(128, 27, CF)
-        If Len(MODULO) = 2 Then
-            xStr1 = Mid(MODULO, 1, 1)
-            xStr2 = Mid(MODULO, 2, 1)
-            doc.ShowTextAt(544, 27, xStr1)
-            doc.ShowTextAt(560, 27, xStr2)
-        ElseIf Len(MODULO) = 1 Then
-            xStr1 = Mid(MODULO, 1, 1)
-            doc.ShowTextAt(560, 27, xStr1)
-        End If
+        Intestazione(doc, CF, MODULO)
 
         ' The flag strings print as their boxes below, not as text.
         Riga = 64
@@ -99,23 +102,12 @@ Partial Public Class clsStampaModelloOrdinario
         Dim doc As PDFDocument4 = New PDFDocument4Class
         Dim fnt1 As Integer
         Dim Riga As Integer
-        Dim xStr1 As String
-        Dim xStr2 As String
 
         doc.Open(PathModelli & "\13.pdf", "")
         fnt1 = doc.AddFont("Lucida Console", False, False, False, False)
         doc.UseFont(fnt1, 8)
 
-        doc.ShowTextAt(128, 27, CF)
-        If Len(MODULO) = 2 Then
-            xStr1 = Mid(MODULO, 1, 1)
-            xStr2 = Mid(MODULO, 2, 1)
-            doc.ShowTextAt(544, 27, xStr1)
-            doc.ShowTextAt(560, 27, xStr2)
-        ElseIf Len(MODULO) = 1 Then
-            xStr1 = Mid(MODULO, 1, 1)
-            doc.ShowTextAt(560, 27, xStr1)
-        End If
+        Intestazione(doc, CF, MODULO)
 
         ' Each block starts 150 below the one before, from 64; its rows are 30 apart.
         For Blocco As Integer = 0 To 4
