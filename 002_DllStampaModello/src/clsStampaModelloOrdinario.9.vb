@@ -37,10 +37,14 @@ Partial Public Class clsStampaModelloOrdinario
     End Function
 
     ''' <summary>
-    ''' The header of sheets 8 and 13, as on sheets 4 to 12: the fiscal code, and MODULO in two
-    ''' boxes, a single character in the right one.
+    ''' Opens template Foglio.pdf for sheets 8 and 13, in the fixed-width font, with the header as
+    ''' on sheets 4 to 12: the fiscal code, and MODULO in two boxes, a single character in the
+    ''' right one.
     ''' </summary>
-    Private Sub Intestazione(ByVal doc As PDFDocument4, ByVal CF As String, ByVal MODULO As String)
+    Private Function ApriFoglio(ByVal Foglio As Integer, ByVal CF As String, ByVal MODULO As String) As PDFDocument4
+        Dim doc As PDFDocument4 = New PDFDocument4Class
+        doc.Open(PathModelli & "\" & Foglio & ".pdf", "")
+        doc.UseFont(doc.AddFont("Lucida Console", False, False, False, False), 8)
         doc.ShowTextAt(128, 27, CF)
         If Len(MODULO) = 2 Then
             doc.ShowTextAt(544, 27, Mid(MODULO, 1, 1))
@@ -48,23 +52,17 @@ Partial Public Class clsStampaModelloOrdinario
         ElseIf Len(MODULO) = 1 Then
             doc.ShowTextAt(560, 27, MODULO)
         End If
-    End Sub
+        Return doc
+    End Function
 
     ''' <summary>
     ''' Fills sheet 8 from template 8.pdf: slots 1 to 60 and 71 to 76, five to a row, then the five
     ''' rows of 12 boxes that F81 to F85 hold for the flag strings of slots 8, 36, 38, 42 and 48.
     ''' </summary>
     Public Sub CreaFoglio8(ByVal Dato() As String, ByVal PROGRESSIVO As String, ByVal MODULO As String, ByVal CF As String, ByVal F81() As String, ByVal F82() As String, ByVal F83() As String, ByVal F84() As String, ByVal F85() As String)
-        Dim doc As PDFDocument4 = New PDFDocument4Class
-        Dim fnt1 As Integer
+        Dim doc As PDFDocument4 = ApriFoglio(8, CF, MODULO)
         Dim Riga As Integer
         Dim Colonna As Integer
-
-        doc.Open(PathModelli & "\8.pdf", "")
-        fnt1 = doc.AddFont("Lucida Console", False, False, False, False)
-        doc.UseFont(fnt1, 8)
-
-        Intestazione(doc, CF, MODULO)
 
         ' The flag strings print as their boxes below, not as text.
         Riga = 64
@@ -99,15 +97,8 @@ Partial Public Class clsStampaModelloOrdinario
     ''' 401, each four rows of four.
     ''' </summary>
     Public Sub CreaFoglio13(ByVal Dato() As String, ByVal PROGRESSIVO As String, ByVal MODULO As String, ByVal CF As String)
-        Dim doc As PDFDocument4 = New PDFDocument4Class
-        Dim fnt1 As Integer
+        Dim doc As PDFDocument4 = ApriFoglio(13, CF, MODULO)
         Dim Riga As Integer
-
-        doc.Open(PathModelli & "\13.pdf", "")
-        fnt1 = doc.AddFont("Lucida Console", False, False, False, False)
-        doc.UseFont(fnt1, 8)
-
-        Intestazione(doc, CF, MODULO)
 
         ' Each block starts 150 below the one before, from 64; its rows are 30 apart.
         For Blocco As Integer = 0 To 4
