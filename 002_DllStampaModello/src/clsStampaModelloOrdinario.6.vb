@@ -93,7 +93,7 @@ Partial Public Class clsStampaModelloOrdinario
         '****SEZIONE REDDITI CONTRIBUENTI FORFETARI
         mDoc.ShowTextAt(134, 292, Dato(611))     'vp.31
         If Dato(612) = "0" Then Dato(612) = ""
-        mDoc.ShowTextAt(380, 292, DaBooleanAX(True))    'vp.32
+        mDoc.ShowTextAt(380, 292, DaBooleanAX(Dato(612)))    'vp.32
         If Dato(613) = "0" Then Dato(613) = ""
         mDoc.ShowTextAt(468, 292, DaBooleanAX(Dato(613)))    'vp.33
 

@@ -249,7 +249,7 @@ Partial Public Class clsStampaModelloOrdinario
                     F1(2) = ""
                     ' "1" marks the box in slot 2 and "2" marks the box in slot 1. Any other value
                     ' leaves both blank.
-                    Select Case RsFR.Fields("TIPOINVIO").Value
+                    Select Case RsFR.Fields("TIPOINVIO").Value & ""
 
                         Case "1"
                             F1(1) = ""
@@ -714,7 +714,7 @@ Partial Public Class clsStampaModelloOrdinario
 
                             ' This first block knows only "F" and "D". Any other value, including
                             ' "A", leaves both boxes blank. Blocks 603 to 609 also accept "A".
-                            Select Case RsG3.Fields("DB602001").Value
+                            Select Case RsG3.Fields("DB602001").Value & ""
                                 Case "F"
                                     F7(4) = "X"
                                 Case "D"
@@ -744,7 +744,7 @@ Partial Public Class clsStampaModelloOrdinario
                             ' Each block from 603 to 609 uses the same layout: one of three boxes
                             ' from the type code, then three copied fields, then the B07/A07
                             ' choice, then the 008 flag.
-                            Select Case RsG3.Fields("DB603001").Value
+                            Select Case RsG3.Fields("DB603001").Value & ""
                                 Case "F"
                                     F7(11) = "X"
                                 Case "A"
@@ -769,7 +769,7 @@ Partial Public Class clsStampaModelloOrdinario
                                 F7(18) = RsG3.Fields("DB603008").Value
                             End If
 
-                            Select Case RsG3.Fields("DB604001").Value
+                            Select Case RsG3.Fields("DB604001").Value & ""
                                 Case "F"
                                     F7(19) = "X"
                                 Case "A"
@@ -794,7 +794,7 @@ Partial Public Class clsStampaModelloOrdinario
                                 F7(26) = RsG3.Fields("DB604008").Value
                             End If
 
-                            Select Case RsG3.Fields("DB605001").Value
+                            Select Case RsG3.Fields("DB605001").Value & ""
                                 Case "F"
                                     F7(27) = "X"
                                 Case "A"
@@ -819,7 +819,7 @@ Partial Public Class clsStampaModelloOrdinario
                                 F7(34) = RsG3.Fields("DB605008").Value
                             End If
 
-                            Select Case RsG3.Fields("DB606001").Value
+                            Select Case RsG3.Fields("DB606001").Value & ""
                                 Case "F"
                                     F7(35) = "X"
                                 Case "A"
@@ -844,7 +844,7 @@ Partial Public Class clsStampaModelloOrdinario
                                 F7(42) = RsG3.Fields("DB606008").Value
                             End If
 
-                            Select Case RsG3.Fields("DB607001").Value
+                            Select Case RsG3.Fields("DB607001").Value & ""
                                 Case "F"
                                     F7(43) = "X"
                                 Case "A"
@@ -869,7 +869,7 @@ Partial Public Class clsStampaModelloOrdinario
                                 F7(50) = RsG3.Fields("DB607008").Value
                             End If
 
-                            Select Case RsG3.Fields("DB608001").Value
+                            Select Case RsG3.Fields("DB608001").Value & ""
                                 Case "F"
                                     F7(51) = "X"
                                 Case "A"
@@ -894,7 +894,7 @@ Partial Public Class clsStampaModelloOrdinario
                                 F7(58) = RsG3.Fields("DB608008").Value
                             End If
 
-                            Select Case RsG3.Fields("DB609001").Value
+                            Select Case RsG3.Fields("DB609001").Value & ""
                                 Case "F"
                                     F7(59) = "X"
                                 Case "A"

@@ -21,6 +21,8 @@ Public Class StampaTests
         For i = 0 To Attesi.Length - 1
             Assert.Contains(Attesi(i), Fogli(i))
         Next
+        ' Sheet 7 marks no box: its flags (vp.32 among them) are all false.
+        Assert.DoesNotContain("X", Fogli(6))
         ' Module 2 has no G3 row: its sheet 11 keeps none of module 1's values.
         Assert.DoesNotContain("VENTICINQUE", Fogli(16))
     End Sub
