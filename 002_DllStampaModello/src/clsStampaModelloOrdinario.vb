@@ -959,10 +959,10 @@ Partial Public Class clsStampaModelloOrdinario
                             ' blank, anything else marks "X". "100000000001" marks boxes 1 and 12.
                             F9(8) = Trim(F9(8))
                             For a As Integer = 1 To 12
-                                ' Past the end of a shorter string Mid returns "", which is not
-                                ' "0", so the remaining boxes are marked "X".
+                                ' Past the end of a shorter string Mid returns "", which leaves
+                                ' the box blank as "0" does.
                                 F81(a) = Mid(F9(8), a, 1)
-                                If F81(a) = "0" Then
+                                If F81(a) = "0" Or F81(a) = "" Then
                                     F81(a) = ""
                                 Else
                                     F81(a) = "X"
@@ -972,7 +972,7 @@ Partial Public Class clsStampaModelloOrdinario
                             F9(36) = Trim(F9(36))
                             For a As Integer = 1 To 12
                                 F82(a) = Mid(F9(36), a, 1)
-                                If F82(a) = "0" Then
+                                If F82(a) = "0" Or F82(a) = "" Then
                                     F82(a) = ""
                                 Else
                                     F82(a) = "X"
@@ -981,7 +981,7 @@ Partial Public Class clsStampaModelloOrdinario
                             F9(38) = Trim(F9(38))
                             For a As Integer = 1 To 12
                                 F83(a) = Mid(F9(38), a, 1)
-                                If F83(a) = "0" Then
+                                If F83(a) = "0" Or F83(a) = "" Then
                                     F83(a) = ""
                                 Else
                                     F83(a) = "X"
@@ -990,7 +990,7 @@ Partial Public Class clsStampaModelloOrdinario
                             F9(42) = Trim(F9(42))
                             For a As Integer = 1 To 12
                                 F84(a) = Mid(F9(42), a, 1)
-                                If F84(a) = "0" Then
+                                If F84(a) = "0" Or F84(a) = "" Then
                                     F84(a) = ""
                                 Else
                                     F84(a) = "X"
@@ -999,7 +999,7 @@ Partial Public Class clsStampaModelloOrdinario
                             F9(48) = Trim(F9(48))
                             For a As Integer = 1 To 12
                                 F85(a) = Mid(F9(48), a, 1)
-                                If F85(a) = "0" Then
+                                If F85(a) = "0" Or F85(a) = "" Then
                                     F85(a) = ""
                                 Else
                                     F85(a) = "X"

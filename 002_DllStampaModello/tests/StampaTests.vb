@@ -23,6 +23,8 @@ Public Class StampaTests
         Next
         ' Sheet 7 marks no box: its flags (vp.32 among them) are all false.
         Assert.DoesNotContain("X", Fogli(6))
+        ' Sheet 8 marks boxes 1 and 12 of "100000000001" and none for the empty flag strings.
+        Assert.Equal(2, Fogli(7).Count(Function(c) c = "X"c))
         ' Module 2 has no G3 row: its sheet 11 keeps none of module 1's values.
         Assert.DoesNotContain("VENTICINQUE", Fogli(16))
     End Sub
