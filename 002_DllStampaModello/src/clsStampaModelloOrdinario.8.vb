@@ -233,8 +233,8 @@ Partial Public Class clsStampaModelloOrdinario
         Riga = 146
         OBJ1.ShowTextAt(168, Riga, Dato(2)) 'anno imposta 
         If Prova Then Dato(3) = "1"
-        ' Dato(3) must hold a value CBool accepts, such as "0" or "1". Here an empty string is not
-        ' replaced with "0" first.
+        ' As on sheet 10, an empty flag becomes "0" (False) before CBool converts it.
+        If Len(Dato(3)) = 0 Then Dato(3) = "0"
         OBJ1.ShowTextAt(225, Riga, DaBooleanAX(CBool(Dato(3)))) 'ripianti 
         OBJ1.ShowTextAt(312, Riga, FormattaADestra(Dato(4), 18, 2)) 'corr. delib.
         OBJ1.ShowTextAt(466, Riga, FormattaADestra(Dato(5), 18, 2)) 'risarc. danani
@@ -286,8 +286,7 @@ Partial Public Class clsStampaModelloOrdinario
         OBJ1.ShowTextAt(168, Riga, FormattaADestra(Dato(34), 18, 2)) ' importo
         OBJ1.ShowTextAt(312, Riga, FormattaADestra(Dato(35), 18, 2)) ' spese
         If Prova Then Dato(36) = "1"
-        ' Dato(36) must also hold a value CBool accepts. An empty string is not replaced here
-        ' either.
+        If Len(Dato(36)) = 0 Then Dato(36) = "0"
         OBJ1.ShowTextAt(464, Riga, DaBooleanAX(CBool(Dato(36)))) 'codice comune 
 
         'Riga 10
