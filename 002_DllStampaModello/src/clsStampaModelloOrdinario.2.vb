@@ -233,8 +233,8 @@ Gestione:
         PDFPrincipale.ShowTextAt(358, 324, Dato(13))
         PDFPrincipale.ShowTextAt(135, 361, Dato(14))
         If Prova Then Dato(15) = "1"
-        ' This runs after the Prova line, so an empty Dato(14) always prints as "0".
-        If Len(Dato(14)) = 0 Then Dato(15) = "0"
+        ' An empty value becomes "0" before DaBooleanAX converts it.
+        If Len(Dato(15)) = 0 Then Dato(15) = "0"
 
         PDFPrincipale.ShowTextAt(260, 361, DaBooleanAX(Dato(15)))
         PDFPrincipale.ShowTextAt(377, 361, FIRMA) 'Firma dichiarante
