@@ -84,6 +84,9 @@ Partial Public Class clsStampaModelloOrdinario
         ' With no pages in the list, no merged file is written.
         If FrmL.lstvLista.Items.Count = 0 Then
             MsgBox("Nessuna stampa creata", vbInformation, "Controllo:")
+            FrmL.Close()
+            FrmL.Dispose()
+            If Not frmProg Is Nothing Then frmProg.Close()
             Exit Sub
         End If
         Pagine = 0
@@ -149,7 +152,9 @@ Gestione:
         F.SubItems.Add(S)
         FrmL.lstvLista.Items.Add(F)
 
-        Do While System.IO.File.Exists(NomeFile) = False
+        ' A save that failed makes no file, so the wait ends after 5 seconds.
+        Dim Scadenza As Date = Now.AddSeconds(5)
+        Do While System.IO.File.Exists(NomeFile) = False And Now < Scadenza
         Loop
         ' Names from SalvaFile go down to the second only, so this pause keeps each save at least
         ' a second after the previous one and gives it a different name.
