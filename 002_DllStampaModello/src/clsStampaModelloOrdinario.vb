@@ -365,8 +365,8 @@ Partial Public Class clsStampaModelloOrdinario
                 RsCT = Nothing
 
 
-                ' The recipient's split code is blanked once before the loop. Each recipient then
-                ' overwrites only as many slots as its code has characters.
+                ' The recipient's split code is blanked before the loop and again for each
+                ' recipient, so a shorter code keeps none of the previous one's characters.
                 For x As Integer = 1 To 16
                     CFSPEZZATO(x) = ""
                 Next
@@ -390,6 +390,7 @@ Partial Public Class clsStampaModelloOrdinario
                 Do Until RsFD.EOF
 
                     SvuotaCampi(F3, 0, F3.Length)
+                    SvuotaCampi(CFSPEZZATO, 1, 16)
                     ' The year on sheet 3 is the fixed text "2018", not a value from the data.
                     F3(0) = "2018"
                     F3(1) = CFAZINTERO
