@@ -1,4 +1,3 @@
-Imports ADODB
 Imports PDFCreatorPilotLib
 Partial Public Class clsStampaModelloOrdinario
     ''' <summary>

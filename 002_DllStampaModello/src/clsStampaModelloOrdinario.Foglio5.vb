@@ -1,6 +1,3 @@
-Imports ADODB
-Imports ZallaFenGestioneErrore.Errore
-
 Partial Public Class clsStampaModelloOrdinario
 
     ''' <summary>

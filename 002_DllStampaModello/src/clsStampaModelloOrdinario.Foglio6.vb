@@ -1,8 +1,3 @@
-Imports ZallaFenGestioneErrore
-Imports ADODB
-Imports System.Math
-Imports adodb.DataTypeEnum
-
 Partial Public Class clsStampaModelloOrdinario
 
     ''' <summary>

@@ -1,6 +1,3 @@
-Imports System.Drawing.Printing
-
-
 Partial Public Class clsStampaModelloOrdinario
 
 

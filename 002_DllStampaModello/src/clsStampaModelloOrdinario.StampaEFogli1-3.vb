@@ -32,7 +32,6 @@ Partial Public Class clsStampaModelloOrdinario
     ''' confirmation message is shown only when StampaSingola is False.
     ''' </summary>
     Public Sub StampaDefinitivamente(Optional NomeFile As String = "", Optional CartellaDestinazioneSingoliFile As String = "", Optional StampaSingola As Boolean = False)
-        Dim Regis As New System.Diagnostics.Process
         Dim Cartella As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
         Dim C As Integer = 1
         Dim Rtmp As String = ""
@@ -135,7 +134,6 @@ Gestione:
         NomeFile = Replace(NomeFile, "/", "")
         NomeFile = Replace(NomeFile, "\", "")
         NomeFile = Replace(NomeFile, ":", "")
-        NomeFile = Replace(NomeFile, ".", "")
         NomeFile = Replace(NomeFile, ".", "")
         NomeFile = Replace(NomeFile, " ", "")
 

@@ -1,5 +1,3 @@
-Imports VB = Microsoft.VisualBasic
-Imports System.Drawing.Printing
 Imports System.Windows.Forms
 Imports ADODB
 

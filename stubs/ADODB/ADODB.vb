@@ -11,11 +11,6 @@ Public Enum LockTypeEnum
     adLockReadOnly = 1
 End Enum
 
-' Imported by the print library, which uses none of its members. A class, not an enum: the import
-' of an enum would bring in System.Enum.Format and hide Visual Basic's Format in that file.
-Public NotInheritable Class DataTypeEnum
-End Class
-
 Public Class Connection
     Friend Db As SqliteConnection
 
