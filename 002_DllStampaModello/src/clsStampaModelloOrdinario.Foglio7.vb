@@ -22,7 +22,7 @@ Partial Public Class clsStampaModelloOrdinario
         ' AddFont returns a font index that UseFont needs. Lucida Console is fixed-width, so
         ' padded amounts line up in the form boxes.
         retValue = mDoc.AddFont("Lucida Console", False, False, False,
-                                   False, CType(1, PDFCreatorPilotLib.fontCharset))
+                                   False, PDFCreatorPilotLib.fontCharset.DEFAULT_CHARSET)
 
         ' Size 8 applies to every ShowTextAt call below, since no other font is selected.
         mDoc.UseFont(retValue, 8)

@@ -201,7 +201,7 @@ Gestione:
         PDFPrincipale.SetLicenseData("Example Licensee", "XXXXX-XXXXX-XXXXX-XXXXX")
 
         PDFPrincipale.Open(PathModelli & "\1.pdf", "")
-        C = PDFPrincipale.AddFont("Lucida Console", False, False, False, False, 1)
+        C = PDFPrincipale.AddFont("Lucida Console", False, False, False, False, fontCharset.DEFAULT_CHARSET)
         ' Size 8 applies to every ShowTextAt call below.
         PDFPrincipale.UseFont(C, 8)
         ' There are 16 boxes 14 points apart, from 337 to 337 + 15*14 = 547. CFAZSPEZZATO is read
@@ -263,7 +263,7 @@ Gestione:
 
 
         PDFPrincipale.Open(PathModelli & "\2.pdf", "")
-        C = PDFPrincipale.AddFont("Lucida Console", False, False, False, False, 1)
+        C = PDFPrincipale.AddFont("Lucida Console", False, False, False, False, fontCharset.DEFAULT_CHARSET)
         PDFPrincipale.UseFont(C, 8)
 
         'SALTO CASELLE CODICE FISCALE
@@ -298,7 +298,7 @@ Gestione:
 
 
         PDFPrincipale.Open(PathModelli & "\3.pdf", "")
-        C = PDFPrincipale.AddFont("Lucida Console", False, False, False, False, 1)
+        C = PDFPrincipale.AddFont("Lucida Console", False, False, False, False, fontCharset.DEFAULT_CHARSET)
         PDFPrincipale.UseFont(C, 8)
 
         PDFPrincipale.ShowTextAt(475, 73, Dato(0))
