@@ -383,7 +383,7 @@ Partial Public Class clsStampaModelloOrdinario
                 ' Recipients come out in the order of the chosen column. FiltroSingoloprogessivo
                 ' and CampoTMP can narrow the set to one progressivo and to one value of the sort
                 ' column.
-                RsFD.Open(("SELECT * FROM D WHERE ID=" & IdcSql & "  AND CodiceAz='" & CodiceAziendaSql & "'" & FiltroSingoloprogessivo + CampoTMP + " ORDER BY " & CampoDOrdinamento) + "", Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+                RsFD.Open("SELECT * FROM D WHERE ID=" & IdcSql & "  AND CodiceAz='" & CodiceAziendaSql & "'" & FiltroSingoloprogessivo & CampoTMP & " ORDER BY " & CampoDOrdinamento, Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 
                 Do Until RsFD.EOF
 
@@ -497,11 +497,11 @@ Partial Public Class clsStampaModelloOrdinario
                             ' so slot 5 reads DB001005 and slot 121 reads DB001121. Slot index and
                             ' field suffix must stay equal, and each array must be declared at
                             ' least as large as its highest suffix.
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 21 To 36
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         F4(51) = RsFG1.Fields("DB001051").Value
@@ -511,19 +511,19 @@ Partial Public Class clsStampaModelloOrdinario
                         F4(55) = RsFG1.Fields("DB001055").Value
 
                         For ksc = 61 To 64
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 71 To 75
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 81 To 85
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 91 To 94
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         F4(101) = RsFG1.Fields("DB001101").Value
@@ -532,11 +532,11 @@ Partial Public Class clsStampaModelloOrdinario
                         F4(112) = RsFG1.Fields("DB001112").Value
 
                         For ksc = 121 To 128
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 131 To 133
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         F4(141) = RsFG1.Fields("DB001141").Value
@@ -547,7 +547,7 @@ Partial Public Class clsStampaModelloOrdinario
                         F4(153) = RsFG1.Fields("DB001153").Value
 
                         For ksc = 161 To 166
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         ' Every module sheet receives the row's progressivo and modulo and the
@@ -559,50 +559,50 @@ Partial Public Class clsStampaModelloOrdinario
                         '-------------------------------------------------------------------------------------------------------------
                         SvuotaCampi(f5, 0, f5.Length)
                         For ksc = 261 To 264
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         For ksc = 271 To 275
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         For ksc = 281 To 285
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         f5(301) = RsFG1.Fields("DB001301").Value
                         f5(302) = RsFG1.Fields("DB001302").Value
                         For ksc = 291 To 294
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 311 To 312
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         For ksc = 321 To 328
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 331 To 333
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         For ksc = 341 To 352
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 361 To 380
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 391 To 398
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         f5(399) = RsFG1.Fields("DB001399").Value
 
                         For ksc = 411 To 413
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 415 To 427
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         CreaFoglio5(f5, RsFG1.Fields("PROGRESSIVO").Value, RsFG1.Fields("MODULO").Value, RsFD.Fields("CF").Value)
@@ -612,23 +612,23 @@ Partial Public Class clsStampaModelloOrdinario
                         '-------------------------------------------------------------------------------------------------------------
                         SvuotaCampi(F6, 0, F6.Length)
                         For ksc = 431 To 444
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         For ksc = 455 To 479
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
 
                         For ksc = 481 To 488
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         ' The two parts are joined with "-", so "12" and "3" give "12-3". Two
                         ' empty parts still print "-".
                         F6(489) = RsFG1.Fields("DB001A89").Value & "-" & RsFG1.Fields("DB001B89").Value
                         For ksc = 490 To 495
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         For ksc = 496 To 501
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
                         Next ksc
                         Dim RsG2 As New ADODB.Recordset
                         ' Without a G2 row, slots 511 to 566 keep their cleared values and sheet 6
@@ -637,15 +637,15 @@ Partial Public Class clsStampaModelloOrdinario
                         If RsG2.EOF = False Then
 
                             For ksc = 511 To 522
-                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 531 To 554
-                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 561 To 566
-                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                         End If
@@ -677,29 +677,29 @@ Partial Public Class clsStampaModelloOrdinario
                         RsG3.Open("SELECT * FROM G2 WHERE ID=" & IdcSql & " AND CodiceAz='" & CodiceAziendaSql & "' AND PROGRESSIVO=" & RsFD.Fields("PROGRESSIVO").Value & " AND MODULO=" & RsFG1.Fields("MODULO").Value & "", Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
                         If RsG3.EOF = False Then
                             For ksc = 531 To 554
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 561 To 566
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
                             For ksc = 571 To 579
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 580 To 589
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
                             For ksc = 590 To 592
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 595 To 602
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 611 To 613
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             '-----------------------------MONOPAGINA QUADRO 6---------------------------------------------------------
@@ -921,11 +921,11 @@ Partial Public Class clsStampaModelloOrdinario
                             F7(67) = RsG3.Fields("DB610001").Value
 
                             For ksc = 701 To 713
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             For ksc = 741 To 746
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000").ToString).Value
+                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             Dim iRitornp As Integer
@@ -940,16 +940,16 @@ Partial Public Class clsStampaModelloOrdinario
                                     ' give "AB12".
                                     F9(iRitornp) = RsG3.Fields("DC001A13").Value & RsG3.Fields("DC001B13").Value
                                 Else
-                                    F9(iRitornp) = RsG3.Fields("DC001" & Format$(iRitornp, "000").ToString).Value
+                                    F9(iRitornp) = RsG3.Fields("DC001" & Format$(iRitornp, "000")).Value
                                 End If
                                 iRitornp = iRitornp + 1
                             Loop Until iRitornp = 55
 
                             For ie As Integer = 55 To 60
-                                F9(ie) = RsG3.Fields("DC001" & Format$(ie, "000").ToString).Value
+                                F9(ie) = RsG3.Fields("DC001" & Format$(ie, "000")).Value
                             Next ie
                             For ie As Integer = 71 To 76
-                                F9(ie) = RsG3.Fields("DC001" & Format$(ie, "000").ToString).Value
+                                F9(ie) = RsG3.Fields("DC001" & Format$(ie, "000")).Value
                             Next ie
 
 
@@ -1024,7 +1024,7 @@ Partial Public Class clsStampaModelloOrdinario
                         If RsG4.EOF = False Then
                             Dim L1 As Integer
                             For ksc = 801 To 819
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000").ToString).Value
+                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
                             Next ksc
                             ' The A and B fields are joined with "-". "5" and "2" give "5-2".
                             F10(820) = RsG4.Fields("DF001A20").Value & "-" & RsG4.Fields("DF001B20").Value
@@ -1032,7 +1032,7 @@ Partial Public Class clsStampaModelloOrdinario
                             F10(822) = RsG4.Fields("DF001A22").Value & "-" & RsG4.Fields("DF001B22").Value
 
                             For ksc = 823 To 834
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000").ToString).Value
+                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             F10(835) = RsG4.Fields("DF001A35").Value & "-" & RsG4.Fields("DF001B35").Value
@@ -1040,7 +1040,7 @@ Partial Public Class clsStampaModelloOrdinario
                             F10(837) = RsG4.Fields("DF001A37").Value & "-" & RsG4.Fields("DF001B37").Value
 
                             For ksc = 838 To 853
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000").ToString).Value
+                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             F10(854) = RsG4.Fields("DF001854").Value
@@ -1051,17 +1051,17 @@ Partial Public Class clsStampaModelloOrdinario
                             F10(859) = RsG4.Fields("DF001A59").Value & "-" & RsG4.Fields("DF001B59").Value
 
                             For ksc = 860 To 874
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000").ToString).Value
+                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
                             Next ksc
                             F10(875) = RsG4.Fields("DF001A75").Value & "-" & RsG4.Fields("DF001B75").Value
 
                             For ksc = 876 To 882
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000").ToString).Value
+                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
                             Next ksc
                             F10(883) = RsG4.Fields("DF001A83").Value & "-" & RsG4.Fields("DF001B83").Value
 
                             For ksc = 884 To 893
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000").ToString).Value
+                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
                             Next ksc
 
                             ' L1 steps one slot per field. Slots 894 to 911 follow in sequence,
@@ -1404,23 +1404,23 @@ Partial Public Class clsStampaModelloOrdinario
                         ' 401, then generates one sheet 13.
                         SvuotaCampi(F13, 1, F13.Length)
                         For i2 As Integer = 1 To 16
-                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000").ToString).Value
+                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000")).Value
                         Next i2
 
                         For i2 As Integer = 101 To 116
-                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000").ToString).Value
+                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000")).Value
                         Next i2
                         For i2 As Integer = 201 To 216
-                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000").ToString).Value
+                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000")).Value
                         Next i2
                         For i2 As Integer = 301 To 316
-                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000").ToString).Value
+                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000")).Value
                         Next i2
                         For i2 As Integer = 301 To 316
-                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000").ToString).Value
+                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000")).Value
                         Next i2
                         For i2 As Integer = 401 To 416
-                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000").ToString).Value
+                            F13(i2) = RsFL.Fields("LB001" & Format$(i2, "000")).Value
                         Next i2
 
 
