@@ -14,7 +14,7 @@ Partial Public Class clsStampaModelloOrdinario
     Dim Base As ADODB.Connection
     Dim Prova As Boolean
     Dim IDs As String
-    Dim FiltroSingoloprogessivo As String = ""
+    Dim FiltroSingoloProgressivo As String = ""
     ' Company data, read once and printed on sheets 1 to 3. The codes are split one character per
     ' slot from index 1.
     Dim CFAZ(16) As String

@@ -41,20 +41,20 @@ Partial Public Class clsStampaModelloOrdinario
         Dim F83(12) As String
         Dim F84(12) As String
         Dim F85(12) As String
-        Dim F1581(16) As String
+        Dim RCFSPEZZATO(16) As String
         ' CFVuoto is passed to sheet 2 as a blank fiscal code when there is no contact row.
         Dim CFVuoto(16) As String
-        Dim f16 As String = ""
-        Dim F17 As String = ""
-        Dim F18 As String = ""
-        Dim f19 As String = ""
-        Dim F20 As String = ""
-        Dim F21 As String = ""
-        Dim F22 As String = ""
-        Dim F23 As String = ""
-        Dim F24 As String = ""
-        Dim F25 As String = ""
-        Dim f7000 As String = ""
+        Dim CFRAPPRESENTANTE As String = ""
+        Dim CARICARAPPRESENTANTE As String = ""
+        Dim COGNOMERAPPRESENTANTE As String = ""
+        Dim NOMERAPPRESENTANTE As String = ""
+        Dim COMUNEAZ As String = ""
+        Dim PROVINCIAAZ As String = ""
+        Dim CAPAZ As String = ""
+        Dim INDIRIZZOAZ As String = ""
+        Dim CODICEATTIVITAAZ As String = ""
+        Dim CODICESEDEAZ As String = ""
+        Dim DATAFIRMA As String = ""
         Dim RsFR As New ADODB.Recordset
         Dim RsCT As New ADODB.Recordset
         Dim RsFD As New ADODB.Recordset
@@ -76,7 +76,7 @@ Partial Public Class clsStampaModelloOrdinario
         IniziaStampa = ControllaEsistenzaModelli(Path)
         If IniziaStampa Then
             Dim x1 As Integer
-            Dim query As Integer
+            Dim Lunghezza As Integer
 
             For x As Integer = 0 To 16
                 CFVuoto(x) = ""
@@ -84,7 +84,7 @@ Partial Public Class clsStampaModelloOrdinario
 
             ' With 0, no progressivo filter is set here and every recipient of the ID is printed.
             If Progressivo <> 0 Then
-                FiltroSingoloprogessivo = " AND PROGRESSIVO=" & Progressivo & " "
+                FiltroSingoloProgressivo = " AND PROGRESSIVO=" & Progressivo & " "
             End If
 
             ' Only the leading number of Idc reaches the SQL text. "42" gives "42", "7x" gives
@@ -118,19 +118,19 @@ Partial Public Class clsStampaModelloOrdinario
                 TELAZ = "XXXXXXXXXXXXXXX"
                 EMAILAZ = "XXXXXXXXXXXXXXX"
                 For a1 As Integer = 1 To 16
-                    F1581(a1) = "X"
+                    RCFSPEZZATO(a1) = "X"
                 Next
-                f16 = "XXXXXXXXXXXXXXXX"
-                F17 = "XXXXXX"
-                F18 = "XXXXXXXXXXXXXXX"
-                f19 = "XXXXXXXXXXXXXXX"
+                CFRAPPRESENTANTE = "XXXXXXXXXXXXXXXX"
+                CARICARAPPRESENTANTE = "XXXXXX"
+                COGNOMERAPPRESENTANTE = "XXXXXXXXXXXXXXX"
+                NOMERAPPRESENTANTE = "XXXXXXXXXXXXXXX"
                 CFINTERMEDIARIO = "XXXXXXXXXXXXXXXX"
-                F20 = "XXXXXXXXXXXXXXXX"
-                F21 = "XX"
-                F22 = "XXXXX"
-                F23 = "XXXXXXXXXXXXXXXX"
-                F24 = "XXX"
-                F25 = "XXX"
+                COMUNEAZ = "XXXXXXXXXXXXXXXX"
+                PROVINCIAAZ = "XX"
+                CAPAZ = "XXXXX"
+                INDIRIZZOAZ = "XXXXXXXXXXXXXXXX"
+                CODICEATTIVITAAZ = "XXX"
+                CODICESEDEAZ = "XXX"
                 SvuotaCampi(F1, 0, F1.Length)
                 SvuotaCampi(F2, 0, F2.Length)
                 SvuotaCampi(F3, 0, F3.Length)
@@ -155,7 +155,7 @@ Partial Public Class clsStampaModelloOrdinario
                 SvuotaCampi(F84, 0, F84.Length)
                 SvuotaCampi(F85, 0, F85.Length)
 
-                CreaFoglio1(F1, CFAZ, F1581)
+                CreaFoglio1(F1, CFAZ, RCFSPEZZATO)
 
                 CreaFoglio2(F2, CFAZ)
 
@@ -191,8 +191,8 @@ Partial Public Class clsStampaModelloOrdinario
                     ' keep their previous content.
                     If Len(RsFR.Fields("CF").Value) > 0 Then
 
-                        query = Len(RsFR.Fields("CF").Value)
-                        For x1 = 1 To query
+                        Lunghezza = Len(RsFR.Fields("CF").Value)
+                        For x1 = 1 To Lunghezza
                             CFAZ(x1) = Mid(RsFR.Fields("CF").Value, x1, 1)
                         Next
 
@@ -211,27 +211,27 @@ Partial Public Class clsStampaModelloOrdinario
                     TELAZ = RsFR.Fields("TEL_FAX").Value
                     EMAILAZ = RsFR.Fields("EMAIL").Value
 
-                    ' The representative's code is split character by character into F1581 in the
-                    ' same way.
+                    ' The representative's code is split character by character into RCFSPEZZATO in
+                    ' the same way.
                     If Len(RsFR.Fields("RCFRS").Value) > 0 Then
 
-                        query = Len(RsFR.Fields("RCFRS").Value)
-                        For x1 = 1 To query
-                            F1581(x1) = Mid(RsFR.Fields("RCFRS").Value, x1, 1)
+                        Lunghezza = Len(RsFR.Fields("RCFRS").Value)
+                        For x1 = 1 To Lunghezza
+                            RCFSPEZZATO(x1) = Mid(RsFR.Fields("RCFRS").Value, x1, 1)
                         Next
 
                     End If
-                    f16 = RsFR.Fields("RCF").Value
-                    F17 = RsFR.Fields("RCODICECARICA").Value
-                    F18 = RsFR.Fields("RCOGNOME").Value
-                    f19 = RsFR.Fields("RNOME").Value
+                    CFRAPPRESENTANTE = RsFR.Fields("RCF").Value
+                    CARICARAPPRESENTANTE = RsFR.Fields("RCODICECARICA").Value
+                    COGNOMERAPPRESENTANTE = RsFR.Fields("RCOGNOME").Value
+                    NOMERAPPRESENTANTE = RsFR.Fields("RNOME").Value
                     CFINTERMEDIARIO = RsFR.Fields("INTCF").Value
-                    F20 = RsFR.Fields("COMUNE").Value
-                    F21 = RsFR.Fields("PR").Value
-                    F22 = RsFR.Fields("CAP").Value
-                    F23 = RsFR.Fields("INDIRIZZO").Value
-                    F24 = RsFR.Fields("CODICEATTIVITA").Value
-                    F25 = RsFR.Fields("CODICESEDE").Value 'attenzione
+                    COMUNEAZ = RsFR.Fields("COMUNE").Value
+                    PROVINCIAAZ = RsFR.Fields("PR").Value
+                    CAPAZ = RsFR.Fields("CAP").Value
+                    INDIRIZZOAZ = RsFR.Fields("INDIRIZZO").Value
+                    CODICEATTIVITAAZ = RsFR.Fields("CODICEATTIVITA").Value
+                    CODICESEDEAZ = RsFR.Fields("CODICESEDE").Value 'attenzione
                 End If
                 RsFR.Close()
                 RsFR = Nothing
@@ -268,11 +268,11 @@ Partial Public Class clsStampaModelloOrdinario
                     F1(6) = NOMEAZ
                     F1(7) = TELAZ
                     F1(8) = EMAILAZ
-                    F1(9) = f16
-                    F1(10) = F17
+                    F1(9) = CFRAPPRESENTANTE
+                    F1(10) = CARICARAPPRESENTANTE
                     F1(11) = ""
-                    F1(12) = F18
-                    F1(13) = f19
+                    F1(12) = COGNOMERAPPRESENTANTE
+                    F1(13) = NOMERAPPRESENTANTE
                     ' CInt makes this a numeric sum, not text joining: NG 3, NH 1 and NL 0 give 4,
                     ' not "310".
                     F1(14) = CInt(RsFR.Fields("NG").Value) + CInt(RsFR.Fields("NH").Value) + CInt(RsFR.Fields("NL").Value)
@@ -306,7 +306,7 @@ Partial Public Class clsStampaModelloOrdinario
 
                     ' The signature date is kept here and split into slots 38 to 40 on every
                     ' recipient's sheet 3.
-                    f7000 = RsFR.Fields("DATAFIRMA").Value
+                    DATAFIRMA = RsFR.Fields("DATAFIRMA").Value
                     ' A null signature is stored as an empty string.
                     If IsDBNull(RsFR.Fields("FIRMASTINT").Value) = False Then
                         FIRMAINT = RsFR.Fields("FIRMASTINT").Value
@@ -324,7 +324,7 @@ Partial Public Class clsStampaModelloOrdinario
                 RsFR = Nothing
 
                 ' The cover sheet is generated once per run, after the company and cover reads.
-                CreaFoglio1(F1, CFAZ, F1581)
+                CreaFoglio1(F1, CFAZ, RCFSPEZZATO)
 
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
@@ -373,17 +373,17 @@ Partial Public Class clsStampaModelloOrdinario
 
                 RsFD = New ADODB.Recordset
 
-                Dim CampoTMP As String = ""
+                Dim FiltroCampoOrdinamento As String = ""
                 If CampoOrdinamentoDaStampare <> "" Then
                     ' This extra filter is added only when a value to print is given. It compares
                     ' the sort column to that value as quoted text, so "A'B" becomes ='A''B'.
-                    CampoTMP = " AND " & CampoDOrdinamento & "='" & Replace(CampoOrdinamentoDaStampare, "'", "''") & "'"
+                    FiltroCampoOrdinamento = " AND " & CampoDOrdinamento & "='" & Replace(CampoOrdinamentoDaStampare, "'", "''") & "'"
                 End If
 
-                ' Recipients come out in the order of the chosen column. FiltroSingoloprogessivo
-                ' and CampoTMP can narrow the set to one progressivo and to one value of the sort
-                ' column.
-                RsFD.Open("SELECT * FROM D WHERE ID=" & IdcSql & "  AND CodiceAz='" & CodiceAziendaSql & "'" & FiltroSingoloprogessivo & CampoTMP & " ORDER BY " & CampoDOrdinamento, Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+                ' Recipients come out in the order of the chosen column. FiltroSingoloProgressivo
+                ' and FiltroCampoOrdinamento can narrow the set to one progressivo and to one value
+                ' of the sort column.
+                RsFD.Open("SELECT * FROM D WHERE ID=" & IdcSql & "  AND CodiceAz='" & CodiceAziendaSql & "'" & FiltroSingoloProgressivo & FiltroCampoOrdinamento & " ORDER BY " & CampoDOrdinamento, Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 
                 Do Until RsFD.EOF
 
@@ -396,22 +396,22 @@ Partial Public Class clsStampaModelloOrdinario
                     F3(3) = NOMEAZ
                     ' Slots 4 to 11 repeat the company address and codes from the company row for
                     ' every recipient.
-                    F3(4) = F20
-                    F3(5) = F21
-                    F3(6) = F22
-                    F3(7) = F23
+                    F3(4) = COMUNEAZ
+                    F3(5) = PROVINCIAAZ
+                    F3(6) = CAPAZ
+                    F3(7) = INDIRIZZOAZ
                     F3(8) = TELAZ
                     F3(9) = EMAILAZ
-                    F3(10) = F24
-                    F3(11) = F25
+                    F3(10) = CODICEATTIVITAAZ
+                    F3(11) = CODICESEDEAZ
 
                     F3(12) = RsFD.Fields("CF").Value
                     ' The recipient's code is split into CFSPEZZATO from slot 1, one character per
                     ' slot.
                     If Len(RsFD.Fields("CF").Value) > 0 Then
 
-                        query = Len(RsFD.Fields("CF").Value)
-                        For x1 = 1 To query
+                        Lunghezza = Len(RsFD.Fields("CF").Value)
+                        For x1 = 1 To Lunghezza
                             CFSPEZZATO(x1) = Mid(RsFD.Fields("CF").Value, x1, 1)
                         Next
 
@@ -463,12 +463,12 @@ Partial Public Class clsStampaModelloOrdinario
                     F3(39) = ""
                     F3(40) = ""
                     ' The signature date is printed only when non-empty and parseable.
-                    If Len(f7000) > 0 Then
-                        If IsDate(f7000) Then
+                    If Len(DATAFIRMA) > 0 Then
+                        If IsDate(DATAFIRMA) Then
 
-                            F3(38) = Format(CDate(f7000).Day, "00")
-                            F3(39) = Format(CDate(f7000).Month, "00")
-                            F3(40) = CDate(f7000).Year
+                            F3(38) = Format(CDate(DATAFIRMA).Day, "00")
+                            F3(39) = Format(CDate(DATAFIRMA).Month, "00")
+                            F3(40) = CDate(DATAFIRMA).Year
 
                         End If
                     End If
@@ -491,18 +491,18 @@ Partial Public Class clsStampaModelloOrdinario
                         ' Each array is cleared before a new row fills it. Slots that the row does
                         ' not read must not keep values from the previous module or recipient.
                         SvuotaCampi(F4, 0, F4.Length)
-                        Dim ksc As Integer
-                        For ksc = 1 To 11
+                        Dim Campo As Integer
+                        For Campo = 1 To 11
                             ' The field name is built from the slot number padded to three digits,
                             ' so slot 5 reads DB001005 and slot 121 reads DB001121. Slot index and
                             ' field suffix must stay equal, and each array must be declared at
                             ' least as large as its highest suffix.
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 21 To 36
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 21 To 36
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
                         F4(51) = RsFG1.Fields("DB001051").Value
                         F4(52) = RsFG1.Fields("DB001052").Value
@@ -510,34 +510,34 @@ Partial Public Class clsStampaModelloOrdinario
                         F4(54) = RsFG1.Fields("DB001054").Value
                         F4(55) = RsFG1.Fields("DB001055").Value
 
-                        For ksc = 61 To 64
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 61 To 64
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 71 To 75
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 71 To 75
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 81 To 85
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 81 To 85
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 91 To 94
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 91 To 94
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
                         F4(101) = RsFG1.Fields("DB001101").Value
                         F4(102) = RsFG1.Fields("DB001102").Value
                         F4(111) = RsFG1.Fields("DB001111").Value
                         F4(112) = RsFG1.Fields("DB001112").Value
 
-                        For ksc = 121 To 128
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 121 To 128
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 131 To 133
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 131 To 133
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
                         F4(141) = RsFG1.Fields("DB001141").Value
                         F4(142) = RsFG1.Fields("DB001142").Value
@@ -546,9 +546,9 @@ Partial Public Class clsStampaModelloOrdinario
                         F4(152) = RsFG1.Fields("DB001152").Value
                         F4(153) = RsFG1.Fields("DB001153").Value
 
-                        For ksc = 161 To 166
-                            F4(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 161 To 166
+                            F4(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
                         ' Every module sheet receives the row's progressivo and modulo and the
                         ' recipient's fiscal code from RsFD, so RsFD must stay on the current
@@ -558,52 +558,52 @@ Partial Public Class clsStampaModelloOrdinario
                         '                                         G2
                         '-------------------------------------------------------------------------------------------------------------
                         SvuotaCampi(f5, 0, f5.Length)
-                        For ksc = 261 To 264
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
-                        For ksc = 271 To 275
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
-                        For ksc = 281 To 285
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 261 To 264
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
+                        For Campo = 271 To 275
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
+                        For Campo = 281 To 285
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
                         f5(301) = RsFG1.Fields("DB001301").Value
                         f5(302) = RsFG1.Fields("DB001302").Value
-                        For ksc = 291 To 294
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 291 To 294
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 311 To 312
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
-                        For ksc = 321 To 328
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 311 To 312
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
+                        For Campo = 321 To 328
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 331 To 333
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
-                        For ksc = 341 To 352
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 331 To 333
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
+                        For Campo = 341 To 352
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 361 To 380
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 361 To 380
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 391 To 398
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 391 To 398
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
                         f5(399) = RsFG1.Fields("DB001399").Value
 
-                        For ksc = 411 To 413
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 411 To 413
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 415 To 427
-                            f5(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 415 To 427
+                            f5(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
                         CreaFoglio5(f5, RsFG1.Fields("PROGRESSIVO").Value, RsFG1.Fields("MODULO").Value, RsFD.Fields("CF").Value)
 
@@ -611,42 +611,42 @@ Partial Public Class clsStampaModelloOrdinario
                         '                                         G3
                         '-------------------------------------------------------------------------------------------------------------
                         SvuotaCampi(F6, 0, F6.Length)
-                        For ksc = 431 To 444
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
-                        For ksc = 455 To 479
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 431 To 444
+                            F6(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
+                        For Campo = 455 To 479
+                            F6(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
 
-                        For ksc = 481 To 488
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 481 To 488
+                            F6(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
                         ' The two parts are joined with "-", so "12" and "3" give "12-3". Two
                         ' empty parts still print "-".
                         F6(489) = RsFG1.Fields("DB001A89").Value & "-" & RsFG1.Fields("DB001B89").Value
-                        For ksc = 490 To 495
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
-                        For ksc = 496 To 501
-                            F6(ksc) = RsFG1.Fields("DB001" & Format$(ksc, "000")).Value
-                        Next ksc
+                        For Campo = 490 To 495
+                            F6(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
+                        For Campo = 496 To 501
+                            F6(Campo) = RsFG1.Fields("DB001" & Format$(Campo, "000")).Value
+                        Next Campo
                         Dim RsG2 As New ADODB.Recordset
                         ' Without a G2 row, slots 511 to 566 keep their cleared values and sheet 6
                         ' is still generated.
                         RsG2.Open("SELECT * FROM G2 WHERE ID=" & IdcSql & " AND CodiceAz='" & CodiceAziendaSql & "' AND PROGRESSIVO=" & RsFD.Fields("PROGRESSIVO").Value & " AND MODULO=" & RsFG1.Fields("MODULO").Value & "", Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
                         If RsG2.EOF = False Then
 
-                            For ksc = 511 To 522
-                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 511 To 522
+                                F6(Campo) = RsG2.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 531 To 554
-                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 531 To 554
+                                F6(Campo) = RsG2.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 561 To 566
-                                F6(ksc) = RsG2.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 561 To 566
+                                F6(Campo) = RsG2.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
                         End If
 
@@ -676,31 +676,31 @@ Partial Public Class clsStampaModelloOrdinario
                         ' exists.
                         RsG3.Open("SELECT * FROM G2 WHERE ID=" & IdcSql & " AND CodiceAz='" & CodiceAziendaSql & "' AND PROGRESSIVO=" & RsFD.Fields("PROGRESSIVO").Value & " AND MODULO=" & RsFG1.Fields("MODULO").Value & "", Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
                         If RsG3.EOF = False Then
-                            For ksc = 531 To 554
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 531 To 554
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 561 To 566
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
-                            For ksc = 571 To 579
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 561 To 566
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
+                            For Campo = 571 To 579
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 580 To 589
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
-                            For ksc = 590 To 592
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 580 To 589
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
+                            For Campo = 590 To 592
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 595 To 602
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 595 To 602
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 611 To 613
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 611 To 613
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
                             '-----------------------------MONOPAGINA QUADRO 6---------------------------------------------------------
                             If RsG3.Fields("DB601001").Value = True Then
@@ -920,30 +920,30 @@ Partial Public Class clsStampaModelloOrdinario
 
                             F7(67) = RsG3.Fields("DB610001").Value
 
-                            For ksc = 701 To 713
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 701 To 713
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            For ksc = 741 To 746
-                                F8(ksc) = RsG3.Fields("DB001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 741 To 746
+                                F8(Campo) = RsG3.Fields("DB001" & Format$(Campo, "000")).Value
+                            Next Campo
 
-                            Dim iRitornp As Integer
+                            Dim NumeroCampo As Integer
                             CreaFoglio7(F8, RsFG1.Fields("PROGRESSIVO").Value, RsFG1.Fields("MODULO").Value, RsFD.Fields("CF").Value, F7)
 
-                            iRitornp = 1
+                            NumeroCampo = 1
                             ' Slots 1 to 54 are read here. The loop stops when the counter reaches
                             ' 55, which is read in the next loop together with 56 to 60.
                             Do
-                                If iRitornp = 13 Then
+                                If NumeroCampo = 13 Then
                                     ' Slot 13 joins two fields with no separator, so "AB" and "12"
                                     ' give "AB12".
-                                    F9(iRitornp) = RsG3.Fields("DC001A13").Value & RsG3.Fields("DC001B13").Value
+                                    F9(NumeroCampo) = RsG3.Fields("DC001A13").Value & RsG3.Fields("DC001B13").Value
                                 Else
-                                    F9(iRitornp) = RsG3.Fields("DC001" & Format$(iRitornp, "000")).Value
+                                    F9(NumeroCampo) = RsG3.Fields("DC001" & Format$(NumeroCampo, "000")).Value
                                 End If
-                                iRitornp = iRitornp + 1
-                            Loop Until iRitornp = 55
+                                NumeroCampo = NumeroCampo + 1
+                            Loop Until NumeroCampo = 55
 
                             For ie As Integer = 55 To 60
                                 F9(ie) = RsG3.Fields("DC001" & Format$(ie, "000")).Value
@@ -1023,25 +1023,25 @@ Partial Public Class clsStampaModelloOrdinario
                         RsG4.Open("SELECT * FROM G3 WHERE ID=" & IdcSql & " AND CodiceAz='" & CodiceAziendaSql & "' AND PROGRESSIVO=" & RsFD.Fields("PROGRESSIVO").Value & " AND MODULO=" & RsFG1.Fields("MODULO").Value & "", Base, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
                         If RsG4.EOF = False Then
                             Dim L1 As Integer
-                            For ksc = 801 To 819
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 801 To 819
+                                F10(Campo) = RsG4.Fields("DF001" & Format$(Campo, "000")).Value
+                            Next Campo
                             ' The A and B fields are joined with "-". "5" and "2" give "5-2".
                             F10(820) = RsG4.Fields("DF001A20").Value & "-" & RsG4.Fields("DF001B20").Value
                             F10(821) = RsG4.Fields("DF001A21").Value & "-" & RsG4.Fields("DF001B21").Value
                             F10(822) = RsG4.Fields("DF001A22").Value & "-" & RsG4.Fields("DF001B22").Value
 
-                            For ksc = 823 To 834
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 823 To 834
+                                F10(Campo) = RsG4.Fields("DF001" & Format$(Campo, "000")).Value
+                            Next Campo
 
                             F10(835) = RsG4.Fields("DF001A35").Value & "-" & RsG4.Fields("DF001B35").Value
                             F10(836) = RsG4.Fields("DF001A36").Value & "-" & RsG4.Fields("DF001B36").Value
                             F10(837) = RsG4.Fields("DF001A37").Value & "-" & RsG4.Fields("DF001B37").Value
 
-                            For ksc = 838 To 853
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 838 To 853
+                                F10(Campo) = RsG4.Fields("DF001" & Format$(Campo, "000")).Value
+                            Next Campo
 
                             F10(854) = RsG4.Fields("DF001854").Value
                             F10(855) = RsG4.Fields("DF001855").Value
@@ -1050,19 +1050,19 @@ Partial Public Class clsStampaModelloOrdinario
                             F10(858) = RsG4.Fields("DF001A58").Value & "-" & RsG4.Fields("DF001B58").Value
                             F10(859) = RsG4.Fields("DF001A59").Value & "-" & RsG4.Fields("DF001B59").Value
 
-                            For ksc = 860 To 874
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 860 To 874
+                                F10(Campo) = RsG4.Fields("DF001" & Format$(Campo, "000")).Value
+                            Next Campo
                             F10(875) = RsG4.Fields("DF001A75").Value & "-" & RsG4.Fields("DF001B75").Value
 
-                            For ksc = 876 To 882
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 876 To 882
+                                F10(Campo) = RsG4.Fields("DF001" & Format$(Campo, "000")).Value
+                            Next Campo
                             F10(883) = RsG4.Fields("DF001A83").Value & "-" & RsG4.Fields("DF001B83").Value
 
-                            For ksc = 884 To 893
-                                F10(ksc) = RsG4.Fields("DF001" & Format$(ksc, "000")).Value
-                            Next ksc
+                            For Campo = 884 To 893
+                                F10(Campo) = RsG4.Fields("DF001" & Format$(Campo, "000")).Value
+                            Next Campo
 
                             ' L1 steps one slot per field. Slots 894 to 911 follow in sequence,
                             ' with 896 and 897 built from A/B pairs.
