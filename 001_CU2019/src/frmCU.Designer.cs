@@ -55,7 +55,7 @@ public partial class frmCU : System.Windows.Forms.Form
 
     private void cmdHelpAnnotazioni_Click(object sender, EventArgs e)
     {
-        My.MyProject.Forms.frmRicerca.CortruisciRicerca("_TCANNOTAZIONI", "");
+        My.MyProject.Forms.frmRicerca.CostruisciRicerca("_TCANNOTAZIONI", "");
         My.MyProject.Forms.frmRicerca.ShowDialog();
     }
 }

@@ -28,7 +28,7 @@ namespace CU2019
         }
 
         // Loads the rows of Tabella; a Filtro that is not empty is their WHERE condition.
-        public void CortruisciRicerca(string Tabella, string Filtro)
+        public void CostruisciRicerca(string Tabella, string Filtro)
         {
             string sql = "SELECT * FROM " + Tabella;
             if (!string.IsNullOrEmpty(Filtro))

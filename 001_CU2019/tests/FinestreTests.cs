@@ -29,7 +29,7 @@ namespace CU2019.Tests
             modello.Close();
         }
 
-        // Job 4: the CU of the recipient selected in the model window, module 1 of each quadro.
+        // The CU of the recipient selected in the model window, module 1 of each quadro.
         static frmCU ApriCU(frmModello modello)
         {
             modello.grdD.CurrentCell = modello.grdD.Rows[0].Cells[0];
@@ -37,7 +37,7 @@ namespace CU2019.Tests
             return Application.OpenForms.OfType<frmCU>().Single();
         }
 
-        // Job 1: the Load fills the six sections with the rows of the model of the settings.
+        // The Load fills the six sections with the rows of the model of the settings.
         [Fact]
         public void Load_RiempieLeSeiSezioni()
         {
@@ -52,7 +52,7 @@ namespace CU2019.Tests
             finally { Chiudi(modello); }
         }
 
-        // Job 2: closing asks while ControllaUscita is true, and "No" keeps the window open.
+        // Closing asks while ControllaUscita is true, and "No" keeps the window open.
         [Fact]
         public void Chiusura_ChiedeConfermaSoloSeControllaUscita()
         {
@@ -68,7 +68,7 @@ namespace CU2019.Tests
             Assert.True(modello.IsDisposed);
         }
 
-        // Job 3: the print button writes the model's merged PDF on the desktop.
+        // The print button writes the model's merged PDF on the desktop.
         [Fact]
         public void Stampa_ScriveIlPdfDelModello()
         {
@@ -118,7 +118,7 @@ namespace CU2019.Tests
             finally { Chiudi(modello); }
         }
 
-        // Job 6: a quadro's tick turns its fields on and off; Annullamento unticks and locks the
+        // A quadro's tick turns its fields on and off; Annullamento unticks and locks the
         // three quadri, another choice unlocks them.
         [Fact]
         public void CU_QuadriAccesiESpenti()
@@ -145,7 +145,7 @@ namespace CU2019.Tests
             finally { Chiudi(modello); }
         }
 
-        // Job 7: the help lists the annotation codes; a filter narrows the list.
+        // The help lists the annotation codes; a filter narrows the list.
         [Fact]
         public void AiutoAnnotazioni_ElencaICodici()
         {
@@ -157,7 +157,7 @@ namespace CU2019.Tests
                 Ambiente.Modali(cu.cmdHelpAnnotazioni.PerformClick, box => { righe = Righe(((frmRicerca)box).grdRicerca); return null; });
                 Assert.Equal(2, righe);
 
-                My.MyProject.Forms.frmRicerca.CortruisciRicerca("_TCANNOTAZIONI", "CODICE = 'AB'");
+                My.MyProject.Forms.frmRicerca.CostruisciRicerca("_TCANNOTAZIONI", "CODICE = 'AB'");
                 Assert.Equal("Seconda", Valore(My.MyProject.Forms.frmRicerca.grdRicerca, "DESCRIZIONE"));
                 Assert.Equal(1, Righe(My.MyProject.Forms.frmRicerca.grdRicerca));
             }

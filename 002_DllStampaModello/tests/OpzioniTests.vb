@@ -91,7 +91,7 @@ Public Class OpzioniTests
         Assert.DoesNotContain("VERDI", Fogli(1))
     End Sub
 
-    ' Job 9: with CU2019.sln in the startup folder, every sheet once with placeholder values.
+    ' With CU2019.sln in the startup folder, every sheet once with placeholder values.
     <Fact>
     Public Sub ModalitaProva_OgniFoglioSenzaDati()
         Dim Segnale = Path.Combine(Application.StartupPath, "CU2019.sln")

@@ -3,7 +3,7 @@ Imports Xunit
 
 Public Class StampaTests
 
-    ' Job 8: every sheet of the model in print order, each with the values that it prints.
+    ' Every sheet of the model in print order, each with the values that it prints.
     <Fact>
     Public Sub IniziaStampa_StampaOgniFoglioConISuoiValori()
         Dim Uscita = NuovaCartella()
